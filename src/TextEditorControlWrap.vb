@@ -294,7 +294,7 @@ Public Class TextEditorControlWrap
     '読み取り専用
     Public Property TextReadOnly() As Boolean
         Get
-            Return Not (_TextEditorControl.Document.ReadOnly)
+            Return (_TextEditorControl.Document.ReadOnly)
         End Get
         Set(ByVal value As Boolean)
             _TextEditorControl.Document.ReadOnly = value
@@ -388,6 +388,7 @@ Public Class TextEditorControlWrap
         Dim TextArea As ICSharpCode.TextEditor.TextArea = _TextEditorControl.ActiveTextAreaControl.TextArea
 
         If Not TextArea.SelectionManager.SelectionIsReadonly AndAlso TextArea.SelectionManager.SelectionCollection.Count <> 0 Then
+            Copy()
             DeleteSelection(TextArea)
         End If
     End Sub
