@@ -95,13 +95,14 @@ Public Class TextArea
     Public ReadOnly Property Caret As Caret
     Public ReadOnly Property SelectionManager As SelectionManager
     Private _firstLine As Integer
-    Private Const Flags As TextFormatFlags = TextFormatFlags.NoPrefix Or TextFormatFlags.NoPadding
+    Private ReadOnly _format As New StringFormat(StringFormat.GenericTypographic) With {.FormatFlags = StringFormatFlags.MeasureTrailingSpaces}
 
     Public Sub New(document As TextDocument)
         Me.Document = document
         Caret = New Caret(document, Me)
         SelectionManager = New SelectionManager(Me)
         DoubleBuffered = True
+        BackColor = SystemColors.Window
         AddHandler document.Changed, Sub() SelectionManager.ClearSelection()
         AddHandler document.UpdateRequested, Sub() Invalidate()
     End Sub
@@ -146,18 +147,24 @@ Public Class TextArea
             Dim markStart As Integer = Math.Min(Math.Max(selectionStart, segment.Offset), lineEnd)
             Dim markEnd As Integer = Math.Min(Math.Max(selectionEnd, markStart), lineEnd)
             Dim y As Integer = (line - _firstLine) * Font.Height
-            Dim x As Integer = DrawPiece(e.Graphics, segment.Offset, markStart, 0, y, fore, Color.Empty)
+            Dim x As Single = DrawPiece(e.Graphics, segment.Offset, markStart, 0, y, fore, Color.Empty)
             x = DrawPiece(e.Graphics, markStart, markEnd, x, y, SystemColors.HighlightText, SystemColors.Highlight)
             DrawPiece(e.Graphics, markEnd, lineEnd, x, y, fore, Color.Empty)
         Next
     End Sub
 
     ''' <summary>Draws the text from offset up to endOffset at x and gives the x after it.</summary>
-    Private Function DrawPiece(g As Graphics, offset As Integer, endOffset As Integer, x As Integer, y As Integer, fore As Color, back As Color) As Integer
+    Private Function DrawPiece(g As Graphics, offset As Integer, endOffset As Integer, x As Single, y As Integer, fore As Color, back As Color) As Single
         Dim text As String = Document.GetText(offset, endOffset - offset)
-        Dim width As Integer = TextRenderer.MeasureText(g, text, Font, Size.Empty, Flags).Width
-        If Not back.IsEmpty Then g.FillRectangle(New SolidBrush(back), x, y, width, Font.Height)
-        TextRenderer.DrawText(g, text, Font, New Point(x, y), fore, Flags)
+        Dim width As Single = g.MeasureString(text, Font, PointF.Empty, _format).Width
+        If Not back.IsEmpty Then
+            Using brush As New SolidBrush(back)
+                g.FillRectangle(brush, x, y, width, Font.Height)
+            End Using
+        End If
+        Using brush As New SolidBrush(fore)
+            g.DrawString(text, Font, brush, x, y, _format)
+        End Using
         Return x + width
     End Function
 End Class
