@@ -128,9 +128,9 @@ Public Class TextEditorControlWrapTests
         Using New ModeFolder()
             Dim wrap As TextEditorControlWrap = NewWrap("")
             wrap.TextMode = "VBNET"
-            Assert.Equal("VBNET", wrap.ActiveTextAreaControl.Document.HighlightingStrategy.Name)
+            Assert.Equal(Color.Sienna, wrap.ActiveTextAreaControl.Document.HighlightingStrategy.GetColorFor("STRING").Color)
             wrap.TextMode = "NORMAL"
-            Assert.Equal("Default", wrap.ActiveTextAreaControl.Document.HighlightingStrategy.Name)
+            Assert.Null(wrap.ActiveTextAreaControl.Document.HighlightingStrategy.GetColorFor("STRING"))
         End Using
     End Sub
 

@@ -2,7 +2,6 @@
 ' src/ calls, written from those callers. A strategy holds the colours of its mode's file by name;
 ' the display paints in "Default" alone.
 Imports System.Drawing
-Imports System.IO
 Imports System.Xml
 
 Namespace Document
@@ -20,15 +19,12 @@ Namespace Document
 
     Public Class DefaultHighlightingStrategy
         Private ReadOnly _colors As New Dictionary(Of String, HighlightColor)
-        Public ReadOnly Property Name As String
 
-        Public Sub New(name As String)
-            Me.Name = name
+        Public Sub New()
         End Sub
 
-        ''' <summary>Reads the mode's name and the color of each element that has a name.</summary>
+        ''' <summary>Reads the color of each element of the mode's file that has a name.</summary>
         Friend Sub New(file As XmlDocument)
-            Me.New(file.DocumentElement.GetAttribute("name"))
             For Each element As XmlElement In file.SelectNodes("//*[@name and @color]")
                 Dim color As String = element.GetAttribute("color")
                 SetColorFor(element.GetAttribute("name"), New HighlightColor(If(color.StartsWith("#"), Drawing.Color.FromArgb(Convert.ToInt32(color.Substring(1), 16)), Drawing.Color.FromName(color)), Drawing.Color.Empty, False, False))
@@ -63,7 +59,7 @@ Namespace Document
     Public Class HighlightingManager
         Public Shared ReadOnly Property Manager As New HighlightingManager()
         Private ReadOnly _modeFiles As New Dictionary(Of String, String)
-        Private ReadOnly _default As New DefaultHighlightingStrategy("Default")
+        Private ReadOnly _default As New DefaultHighlightingStrategy()
 
         Public Sub AddSyntaxModeFileProvider(provider As FileSyntaxModeProvider)
             For Each mode As KeyValuePair(Of String, String) In provider.SyntaxModeFiles

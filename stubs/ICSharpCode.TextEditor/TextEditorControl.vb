@@ -227,11 +227,6 @@ End Enum
 
 ''' <summary>A repaint request; this display repaints the whole area for any of them.</summary>
 Public Class TextAreaUpdate
-    Public ReadOnly Property TextAreaUpdateType As TextAreaUpdateType
-    Public ReadOnly Property Position As TextLocation
-
     Public Sub New(type As TextAreaUpdateType, position As TextLocation)
-        TextAreaUpdateType = type
-        Me.Position = position
     End Sub
 End Class
