@@ -6,6 +6,7 @@ Namespace Document
     ''' <summary>The text of one editor, its lines, undo history and highlighting.</summary>
     Public Class TextDocument
         Private _text As String = ""
+        Private _lineStarts As List(Of Integer)
         Public Property [ReadOnly] As Boolean
         Public Property HighlightingStrategy As DefaultHighlightingStrategy = HighlightingManager.Manager.FindHighlighter("")
         Public ReadOnly Property UndoStack As UndoStack
@@ -57,6 +58,7 @@ Namespace Document
         ''' <summary>Changes the text without recording it.</summary>
         Friend Sub Replace(offset As Integer, length As Integer, text As String)
             _text = _text.Remove(offset, length).Insert(offset, text)
+            _lineStarts = Nothing
             RaiseEvent Changed(Me, EventArgs.Empty)
         End Sub
 
@@ -64,14 +66,16 @@ Namespace Document
             RaiseEvent UpdateRequested(Me, EventArgs.Empty)
         End Sub
 
-        ''' <summary>The offset where each line starts; a line ends after its LF.</summary>
+        ''' <summary>The offset where each line starts; a line ends after its LF. Kept until the text changes.</summary>
         Private Function LineStarts() As List(Of Integer)
+            If _lineStarts IsNot Nothing Then Return _lineStarts
             Dim starts As New List(Of Integer) From {0}
             Dim lf As Integer = _text.IndexOf(ControlChars.Lf)
             While lf >= 0
                 starts.Add(lf + 1)
                 lf = _text.IndexOf(ControlChars.Lf, lf + 1)
             End While
+            _lineStarts = starts
             Return starts
         End Function
 
