@@ -115,6 +115,9 @@ Public Class Search
     If txtSearchString.Text <> String.Empty Then
       ' [次を検索]ボタンを使用可能に変更する
       cmdNextSearch.Enabled = True
+    Else
+      ' 空なら使用不可に戻す
+      cmdNextSearch.Enabled = False
     End If
   End Sub
 

@@ -221,13 +221,13 @@ Public Class TextEditorControlWrap
     Public Property SelectionStart() As Integer
 
         '選択されていた場合は取得位置を返す
-        '選択されていなければキャレットの現在列を返す
+        '選択されていなければキャレットの文書内オフセットを返す
 
         Get
             If _TextEditorControl.ActiveTextAreaControl.SelectionManager.SelectionCollection.Count > 0 Then
                 Return (_TextEditorControl.ActiveTextAreaControl.SelectionManager.SelectionCollection.Item(0).Offset)
             Else
-                Return (_TextEditorControl.ActiveTextAreaControl.Caret.Column)
+                Return (_TextEditorControl.ActiveTextAreaControl.Caret.Offset)
 
             End If
 

@@ -55,6 +55,12 @@ Public Class TextEditorControlWrapTests
         wrap.SelectAll()
         Assert.Equal(0, wrap.SelectionStart)
         Assert.Equal("hello world", wrap.SelectedText)
+        ' With nothing selected it is the caret's offset, here on the second line.
+        wrap = NewWrap("ab" & vbCrLf & "cd")
+        wrap.SelectionStart = 4
+        wrap.SelectionLength = 1
+        wrap.Delete()
+        Assert.Equal(4, wrap.SelectionStart)
     End Sub
 
     <Fact>
