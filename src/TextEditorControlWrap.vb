@@ -234,15 +234,11 @@ Public Class TextEditorControlWrap
         End Get
 
         Set(ByVal value As Integer)
-            Dim seLocate As TextLocation = New TextLocation()
-            Dim selocate2 As TextLocation = New TextLocation()
-
-            ' Start and end are the same offset, so this leaves an empty selection and puts the
+            ' Start and end are the same location, so this leaves an empty selection and puts the
             ' caret at that offset.
-            seLocate = _TextEditorControl.Document.OffsetToPosition(value)
-            selocate2 = _TextEditorControl.Document.OffsetToPosition(value + 0)
-            _TextEditorControl.ActiveTextAreaControl.SelectionManager.SetSelection(seLocate, selocate2)
-            Me._TextEditorControl.ActiveTextAreaControl.Caret.Position = New TextLocation(seLocate.X, seLocate.Y)
+            Dim location As TextLocation = _TextEditorControl.Document.OffsetToPosition(value)
+            _TextEditorControl.ActiveTextAreaControl.SelectionManager.SetSelection(location, location)
+            Me._TextEditorControl.ActiveTextAreaControl.Caret.Position = location
 
         End Set
     End Property
@@ -257,15 +253,13 @@ Public Class TextEditorControlWrap
         End Get
 
         Set(ByVal value As Integer)
-            Dim seLocate As TextLocation = New TextLocation()
-            Dim selocate2 As TextLocation = New TextLocation()
             Dim offset As Integer
             ' Keeps the start of the first selection and extends it by value characters. A
             ' selection must already exist.
             offset = Me._TextEditorControl.ActiveTextAreaControl.SelectionManager.SelectionCollection.Item(0).Offset
-            seLocate = _TextEditorControl.Document.OffsetToPosition(offset)
-            selocate2 = _TextEditorControl.Document.OffsetToPosition(offset + value)
-            _TextEditorControl.ActiveTextAreaControl.SelectionManager.SetSelection(seLocate, selocate2)
+            Dim startLocation As TextLocation = _TextEditorControl.Document.OffsetToPosition(offset)
+            Dim endLocation As TextLocation = _TextEditorControl.Document.OffsetToPosition(offset + value)
+            _TextEditorControl.ActiveTextAreaControl.SelectionManager.SetSelection(startLocation, endLocation)
         End Set
     End Property
 
@@ -428,12 +422,10 @@ Public Class TextEditorControlWrap
 
     '全選択
     Public Sub SelectAll()
-        Dim seLocate As TextLocation = New TextLocation()
-        Dim selocate2 As TextLocation = New TextLocation()
-        seLocate = _TextEditorControl.ActiveTextAreaControl.Document.OffsetToPosition(0)
+        Dim startLocation As TextLocation = _TextEditorControl.ActiveTextAreaControl.Document.OffsetToPosition(0)
         ' Selects from offset 0 to the end of the text.
-        selocate2 = _TextEditorControl.ActiveTextAreaControl.Document.OffsetToPosition(_TextEditorControl.Text.Length)
-        _TextEditorControl.ActiveTextAreaControl.SelectionManager.SetSelection(seLocate, selocate2)
+        Dim endLocation As TextLocation = _TextEditorControl.ActiveTextAreaControl.Document.OffsetToPosition(_TextEditorControl.Text.Length)
+        _TextEditorControl.ActiveTextAreaControl.SelectionManager.SetSelection(startLocation, endLocation)
     End Sub
 
     'ファイル保存
@@ -444,8 +436,7 @@ Public Class TextEditorControlWrap
         ' byte-order mark.
         Dim writer As StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(fileName, False, enc)
 
-        Dim data As String = _TextEditorControl.Text.ToString
-        writer.Write(data)
+        writer.Write(_TextEditorControl.Text)
 
         writer.Close()
     End Sub
@@ -566,16 +557,15 @@ Public Class TextEditorControlWrap
     ''' </summary>
     Public Function Find(ByVal keyword As String, ByVal pos As Integer, ByVal endPos As Integer, ByVal mode As Integer) As Integer
         Dim index As Integer = pos
-        Dim endLocation As Integer = endPos
         Dim matchCase As Boolean
         Dim wholeWord As Boolean = False
 
-        If (mode And 4) = 4 Then
+        If (mode And RichTextBoxFinds.MatchCase) = RichTextBoxFinds.MatchCase Then
             matchCase = True
         Else
             matchCase = False
         End If
-        If (mode And 2) = 2 Then
+        If (mode And RichTextBoxFinds.WholeWord) = RichTextBoxFinds.WholeWord Then
             wholeWord = True
         End If
 
@@ -641,7 +631,7 @@ Public Class TextEditorControlWrap
             ' when pos is already past endPos.
             index = index + 1
 
-            If (index > endLocation) Then Exit While
+            If (index > endPos) Then Exit While
 
         End While
         Return -1
