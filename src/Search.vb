@@ -70,7 +70,7 @@ Public Class Search
     End If
   End Sub
 
-  Private Sub cmdSearchNext_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdNextSearch.Click
+  Private Sub cmdNextSearch_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdNextSearch.Click
     Call PrcSearchNext(moTextBox)
   End Sub
 
